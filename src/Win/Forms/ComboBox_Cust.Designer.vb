@@ -1,0 +1,31 @@
+Namespace Win.Forms
+    <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+    Partial Class ComboBox_Cust
+        Inherits System.Windows.Forms.ComboBox
+
+        'コントロール (Form of UserControl) をオーバーライドして、コンポーネント一覧をクリーンアップします。
+        <System.Diagnostics.DebuggerNonUserCode()> _
+        Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+            Try
+                If disposing AndAlso components IsNot Nothing Then
+                    components.Dispose()
+                End If
+            Finally
+                MyBase.Dispose(disposing)
+            End Try
+        End Sub
+
+        'Windows フォーム デザイナで必要です。
+        Private components As System.ComponentModel.IContainer
+
+        'メモ: 以下のプロシージャは、Windows フォーム デザイナで必要です。
+        'Windows フォーム デザイナを使用して変更してください。 
+        'コード エディタを使って、変更しないでください。
+        <System.Diagnostics.DebuggerStepThrough()> _
+        Private Sub InitializeComponent()
+            components = New System.ComponentModel.Container
+
+        End Sub
+
+    End Class
+End Namespace
