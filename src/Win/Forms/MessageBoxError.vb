@@ -214,6 +214,10 @@ Namespace Win.Forms
 
             'Setting for form
             IconSetting()
+            ' Both sizes come from the designed layout, so they stay the same on every call. The
+            ' small one ends just below the buttons, where the stack-trace box begins.
+            _sizeMax = SizeFromClientSize(New Size(ClientSize.Width, rtxtStackTrace.Bottom + rtxtStackTrace.Left))
+            _sizeMin = SizeFromClientSize(New Size(ClientSize.Width, rtxtStackTrace.Top))
             Me.Size = _sizeMin
             ' Lets the form's KeyDown see keys before the focused control does, which the Alt+F4
             ' handler needs.
@@ -248,12 +252,26 @@ Namespace Win.Forms
             End If
         End Sub
 
+        ''' <summary>
+        ''' UnhandledExceptionの型とメッセージを返す
+        ''' </summary>
+        Private Function getErrorMessage() As String
+            Return getErrorMessage(_unhandledExceptionE.Exception)
+        End Function
+
+        ''' <summary>
+        ''' 例外の型とメッセージを返す
+        ''' </summary>
+        Private Function getErrorMessage(ByVal ex As Exception) As String
+            Return ex.GetType().FullName & Environment.NewLine & ex.Message
+        End Function
+
 #End Region
 
 #Region "詳細部分表示変更"
 
         ''' <summary>アイコン</summary>
-        Private _Icon As System.Drawing.Icon
+        Private _Icon As System.Drawing.Icon = SystemIcons.Error
 
         ''' <summary>
         ''' 詳細部分の表示切り替え
