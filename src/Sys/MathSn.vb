@@ -29,30 +29,30 @@ Namespace Sys
             Dim i As Integer
 
             If bln = True Then
-                Dim MaxValue As Decimal
+                Dim MaxValue As Decimal?
                 For i = 0 To Length - 1
                     If scopeStart <= Decimal.Parse(value(i).ToString) _
                     AndAlso scopeEnd > Decimal.Parse(value(i).ToString) Then
-                        If MaxValue = Nothing Then
+                        If MaxValue Is Nothing Then
                             MaxValue = Decimal.Parse(value(i).ToString)
                         ElseIf MaxValue < Decimal.Parse(value(i).ToString) Then
                             MaxValue = Decimal.Parse(value(i).ToString)
                         End If
                     End If
                 Next
-                Return MaxValue
+                Return MaxValue.GetValueOrDefault()
             ElseIf bln = False Then
-                Dim MinValue As Decimal
+                Dim MinValue As Decimal?
                 For i = 0 To Length - 1
                     If scopeEnd <= Decimal.Parse(value(i).ToString) Then
-                        If MinValue = Nothing Then
+                        If MinValue Is Nothing Then
                             MinValue = Decimal.Parse(value(i).ToString)
                         ElseIf MinValue > Decimal.Parse(value(i).ToString) Then
                             MinValue = Decimal.Parse(value(i).ToString)
                         End If
                     End If
                 Next
-                Return MinValue
+                Return MinValue.GetValueOrDefault()
             End If
 
             Return Nothing
