@@ -314,10 +314,10 @@ Public Class DataGridView_Cust
                             ' On this path nextCtrl is True. When no editable cell is left, focus
                             ' passes to the next control on the form.
                             Call NextCellMove(True)
-                            e.Handled = True
+                            Return False
                         Else
                             Call PreviousCellMove(True)
-                            e.Handled = True
+                            Return False
                         End If
                     End If
                 ElseIf EnterFocus = EnterMode_Type.LeftRight Then
