@@ -4,10 +4,12 @@ Imports Ralmerio.Sys.FIOsn
 Public Class FIOsnTests
   Implements IDisposable
 
-  Private ReadOnly _path As String = Path.GetTempFileName()
+  ' A folder of its own: the file dialogs list the folder, and /tmp can hold pipes that block them.
+  Private ReadOnly _folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+  Private ReadOnly _path As String = Path.Combine(_folder, "data")
 
   Public Sub Dispose() Implements IDisposable.Dispose
-    File.Delete(_path)
+    Directory.Delete(_folder, True)
   End Sub
 
   Private Function Opened() As OpenFileDialog
@@ -46,9 +48,9 @@ Public Class FIOsnTests
     Assert.Equal(FileSOResult.Miss, r)
     Modal.Boxes(Sub() r = OpenFromXmlFile(Opened(), GetType(Integer), result), accept)
     Assert.Equal(FileSOResult.Miss, r)
-    Modal.Boxes(Sub() r = SaveToXmlFile(1, New SaveFileDialog()))
+    Modal.Boxes(Sub() r = SaveToXmlFile(1, New SaveFileDialog With {.InitialDirectory = _folder}))
     Assert.Equal(FileSOResult.Cancel, r)
-    Modal.Boxes(Sub() r = OpenFromBinaryFile(New OpenFileDialog(), result))
+    Modal.Boxes(Sub() r = OpenFromBinaryFile(New OpenFileDialog With {.InitialDirectory = _folder}, result))
     Assert.Equal(FileSOResult.Cancel, r)
   End Sub
 End Class
