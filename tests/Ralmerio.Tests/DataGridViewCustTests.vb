@@ -101,6 +101,8 @@ Public Class DataGridViewCustTests
       Assert.Equal(New Point(3, 0), grid.At)
       grid.Dialog(Keys.Right)
       grid.Dialog(Keys.Right)
+      Assert.Equal(New Point(3, 1), grid.At)
+      grid.Dialog(Keys.Right)
       ' No editable cell is left: the dialog-key path stays, the grid-key path moves on.
       Assert.Equal(New Point(3, 1), grid.At)
       Assert.Same(grid, frm.ActiveControl)
