@@ -38,6 +38,14 @@ Public Class Check
          False = Int32.TryParse(scpEnd, scpEndValue) Then
         Return False
       End If
+      Dim parseValue As Integer
+      If False = Int32.TryParse(textBox.Text, parseValue) Then
+        Win.Forms.MessageBoxCust.Show("正の整数のみ入力してください。", _
+                                      "値が正の整数ではありません。", _
+                                      MessageBoxButtons.OK, _
+                                      MessageBoxIcon.Error)
+        Return False
+      End If
       '入力値が規定値の範囲に適合しないなら
       If (scpStartValue > Integer.Parse(textBox.Text) OrElse _
           Integer.Parse(textBox.Text) > scpEndValue) Then
@@ -76,6 +84,14 @@ Public Class Check
       Dim scpStartValue As Decimal
       If False = Decimal.TryParse(scpStart, scpStartValue) OrElse _
          False = Decimal.TryParse(scpEnd, scpEndValue) Then
+        Return False
+      End If
+      Dim parseValue As Decimal
+      If False = Decimal.TryParse(textBox.Text, parseValue) Then
+        Win.Forms.MessageBoxCust.Show("数値のみ入力してください。", _
+                                      "値が数値ではありません。", _
+                                      MessageBoxButtons.OK, _
+                                      MessageBoxIcon.Error)
         Return False
       End If
       '入力値が規定値の範囲に適合しないなら

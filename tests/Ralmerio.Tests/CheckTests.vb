@@ -38,6 +38,17 @@ Public Class CheckTests
   End Sub
 
   <Fact>
+  Public Sub TextBoxScopeRejectsTextThatIsNotANumber()
+    Dim box As New TextBox With {.Text = "abc"}
+    Dim ok As Boolean = True
+    Assert.Equal("値が数値ではありません。", Modal.Boxes(Sub() ok = Check.CheckValueScope(box, "0", "100")).Single().Item1)
+    Assert.False(ok)
+    box.Text = "1.5"
+    Assert.Equal("値が正の整数ではありません。", Modal.Boxes(Sub() ok = Check.CheckValueScope(box, "0", "100", True)).Single().Item1)
+    Assert.False(ok)
+  End Sub
+
+  <Fact>
   Public Sub StringScopeChecksTheFormatBeforeTheRange()
     Dim ok As Boolean = True
     For Each bad In {"5-", "abc", "1+2"}
