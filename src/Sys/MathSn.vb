@@ -27,11 +27,13 @@ Namespace Sys
 
             Dim Length As Integer = value.Count
             Dim i As Integer
+            Dim dec As Decimal
 
             If bln = True Then
                 Dim MaxValue As Decimal?
                 For i = 0 To Length - 1
-                    If scopeStart <= Decimal.Parse(value(i).ToString) _
+                    If Decimal.TryParse(value(i).ToString, dec) _
+                    AndAlso scopeStart <= Decimal.Parse(value(i).ToString) _
                     AndAlso scopeEnd > Decimal.Parse(value(i).ToString) Then
                         If MaxValue Is Nothing Then
                             MaxValue = Decimal.Parse(value(i).ToString)
@@ -44,7 +46,9 @@ Namespace Sys
             ElseIf bln = False Then
                 Dim MinValue As Decimal?
                 For i = 0 To Length - 1
-                    If scopeEnd <= Decimal.Parse(value(i).ToString) Then
+                    If Decimal.TryParse(value(i).ToString, dec) _
+                    AndAlso scopeStart <= Decimal.Parse(value(i).ToString) _
+                    AndAlso scopeEnd > Decimal.Parse(value(i).ToString) Then
                         If MinValue Is Nothing Then
                             MinValue = Decimal.Parse(value(i).ToString)
                         ElseIf MinValue > Decimal.Parse(value(i).ToString) Then

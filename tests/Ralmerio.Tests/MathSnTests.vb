@@ -14,14 +14,15 @@ Public Class MathSnTests
 
   <Fact>
   Public Sub ScopeMaxValueOverAnArrayListRange()
-    Dim values As New ArrayList From {1, 5, 9, 12}
+    ' Text counts as out of range.
+    Dim values As New ArrayList From {1, 5, "x", 9, 12}
     Assert.Equal(9D, ScopeMaxValue(values, 10D, 2D))
     Assert.Equal(5D, ScopeMaxValue(values, 9D, 5D))
-    Assert.Equal(5D, ScopeMaxValue(values, 4D, bln:=False))
+    Assert.Equal(5D, ScopeMaxValue(values, 10D, 2D, False))
     Assert.Equal(0D, ScopeMaxValue(values, 1D))
     ' Zero is a value like any other, not a mark of "nothing found yet".
     Assert.Equal(0D, ScopeMaxValue(New ArrayList From {-3, 0, -1}, 1D, -5D))
-    Assert.Equal(0D, ScopeMaxValue(New ArrayList From {5, 0, 3}, 0D, bln:=False))
+    Assert.Equal(0D, ScopeMaxValue(New ArrayList From {5, 0, 3}, 10D, -1D, False))
   End Sub
 
   <Fact>
