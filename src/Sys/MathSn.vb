@@ -291,7 +291,7 @@ Namespace Sys
             If Not startIndex > endIndex Then
                 If Length >= startIndex Then
                     If Length < endIndex Then
-                        Return 0
+                        Return -1
                     End If
                     For i = startIndex To endIndex
                         If Decimal.TryParse(column.Table.Rows.Item(i).Item(column.ColumnName).ToString, DecArray(i)) Then
@@ -318,7 +318,7 @@ Namespace Sys
                     Return result
                 End If
             End If
-            Return 0
+            Return -1
 
         End Function
 

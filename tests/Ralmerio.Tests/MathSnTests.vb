@@ -54,8 +54,8 @@ Public Class MathSnTests
     Dim a = Table().Columns("a")
     Assert.Throws(Of ArgumentException)(Function() ScopeMaxValue(a, 2, 1))
     Assert.Throws(Of ArgumentException)(Function() ScopeMaxValue(a, 0, 4))
-    Assert.Equal(0, ScopeMaxValueIndex(a, 2, 1))
-    Assert.Equal(0, ScopeMaxValueIndex(a, 0, 4))
+    Assert.Equal(-1, ScopeMaxValueIndex(a, 2, 1))
+    Assert.Equal(-1, ScopeMaxValueIndex(a, 0, 4))
   End Sub
 
   <Fact>
