@@ -499,9 +499,10 @@ Namespace Sys
             If Double.IsNaN(Value) Then
                 Return Value
             ElseIf Value > 0 Then
-                RetVal = Math.Ceiling(Value * DecPowerValue) / DecPowerValue
+                ' Decimal's 15 significant digits drop the binary error of a product such as 1.1 * 100.
+                RetVal = Math.Ceiling(Convert.ToDecimal(Value * DecPowerValue)) / DecPowerValue
             Else
-                RetVal = Math.Floor(Value * DecPowerValue) / DecPowerValue
+                RetVal = Math.Floor(Convert.ToDecimal(Value * DecPowerValue)) / DecPowerValue
             End If
             If bln AndAlso DecPointUC(Convert.ToDecimal(Value)) > DecPoint Then
                 If msg <> "" Then
@@ -568,9 +569,9 @@ Namespace Sys
             If Double.IsNaN(value) Then
                 Return value
             ElseIf value > 0 Then
-                RetVal = Math.Floor(value * DecPowerValue) / DecPowerValue
+                RetVal = Math.Floor(Convert.ToDecimal(value * DecPowerValue)) / DecPowerValue
             Else
-                RetVal = Math.Ceiling(value * DecPowerValue) / DecPowerValue
+                RetVal = Math.Ceiling(Convert.ToDecimal(value * DecPowerValue)) / DecPowerValue
             End If
             If bln AndAlso (DecPointUC(Convert.ToDecimal(value)) > DecPoint) Then
                 If msg <> "" Then
@@ -635,9 +636,9 @@ Namespace Sys
             If Double.IsNaN(value) Then
                 Return value
             ElseIf value > 0 Then
-                RetVal = Math.Floor(value * DecPowerValue + 0.5) / DecPowerValue
+                RetVal = Math.Floor(Convert.ToDecimal(value * DecPowerValue) + 0.5D) / DecPowerValue
             Else
-                RetVal = Math.Ceiling(value * DecPowerValue - 0.5) / DecPowerValue
+                RetVal = Math.Ceiling(Convert.ToDecimal(value * DecPowerValue) - 0.5D) / DecPowerValue
             End If
             If bln AndAlso (DecPointUC(Convert.ToDecimal(value)) > DecPoint) Then
                 If msg <> "" Then

@@ -85,6 +85,10 @@ Public Class MathSnTests
     Assert.Equal(3.0R, MyRound(2.5R, 0), 12)
     Assert.Equal(-3.0R, MyRound(-2.5R, 0), 12)
     Assert.True(Double.IsNaN(MyRound(Double.NaN, 1)))
+    ' 1.1 * 100 is a hair over 110 in binary, 0.29 * 100 a hair under 29, 1.005 * 100 under 100.5.
+    Assert.Equal(1.1R, MyRoundUp(1.1R, 2), 12)
+    Assert.Equal(0.29R, MyRoundDown(0.29R, 2), 12)
+    Assert.Equal(1.01R, MyRound(1.005R, 2), 12)
   End Sub
 
   <Fact>
