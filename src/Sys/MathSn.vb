@@ -662,12 +662,12 @@ Namespace Sys
         ''' </summary>
         ''' <param name="value">処理する値</param>
         Public Shared Function DecPointUC(ByVal value As Decimal) As Integer
-            Dim calValue As Integer = Convert.ToInt32(Math.Floor(value))
+            Dim calValue As Decimal = Math.Floor(value)
             Dim fValue As Decimal = (value - calValue)
             If fValue = Decimal.Zero Then
                 Return 0
             Else
-                Return fValue.ToString.Length - 2
+                Return fValue.ToString.TrimEnd("0"c).Length - 2
             End If
         End Function
 
