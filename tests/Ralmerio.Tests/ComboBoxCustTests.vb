@@ -59,6 +59,7 @@ Public Class ComboBoxCustTests
       combo.ReadOnly = True
       Assert.Equal(Color.FromArgb(255, 251, 223), combo.BackColor)
       Assert.Empty(combo.ContextMenu.MenuItems)
+      combo.ReadOnly = True
       combo.ReadOnly = False
       Assert.Equal(Color.LightBlue, combo.BackColor)
       Assert.Null(combo.ContextMenu)

@@ -168,10 +168,9 @@ Namespace Win.Forms
                 Return _ReadOnly
             End Get
             Set(ByVal value As Boolean)
-                _ReadOnly = value
                 If value Then
-                    ' The colour is saved before tinting so that switching back restores it.
-                    _DefaultBackColor = BackColor
+                    ' The colour is saved before the first tint so that switching back restores it.
+                    If Not _ReadOnly Then _DefaultBackColor = BackColor
                     Me.BackColor = Color.FromArgb(255, 251, 223)
                     ' An empty menu replaces the default edit menu, so right-click offers no cut
                     ' or paste.
@@ -186,6 +185,7 @@ Namespace Win.Forms
                     Me.SetStyle(ControlStyles.Selectable, True)
                     Me.SetStyle(ControlStyles.UserMouse, False)
                 End If
+                _ReadOnly = value
             End Set
         End Property
 
