@@ -109,6 +109,14 @@ Public Class DataGridViewCustTests
       grid.GridKey(Keys.Tab)
       Assert.IsType(Of Button)(frm.ActiveControl)
     End Using
+    ' With no rows there is no current cell: Tab stays, or on the grid-key path moves on.
+    Using frm = Shown(0, grid)
+      grid.TabStopNotReadOnly = True
+      grid.Dialog(Keys.Tab Or Keys.Shift)
+      Assert.Same(grid, frm.ActiveControl)
+      grid.GridKey(Keys.Tab)
+      Assert.IsType(Of Button)(frm.ActiveControl)
+    End Using
   End Sub
 
   <Fact>

@@ -444,7 +444,8 @@ Public Class DataGridView_Cust
     Private Function NextCell() As DataGridViewCell
         ' The scan covers the rest of the current row to the right, then each later row from
         ' column 0. The first cell that is both visible and not read-only wins. Nothing is
-        ' returned when none is found. CurrentCell must not be Nothing.
+        ' returned when none is found, or when there is no current cell.
+        If CurrentCell Is Nothing Then Return Nothing
         For i As Integer = CurrentRow.Index To Rows.Count - 1
             If CurrentRow.Index = i Then
                 For j As Integer = CurrentCell.ColumnIndex + 1 To Columns.Count - 1
@@ -478,6 +479,7 @@ Public Class DataGridView_Cust
     Private Function PreviousCell() As DataGridViewCell
         ' This mirrors NextCell. It scans left in the current row, then each earlier row from the
         ' last column. Nothing is returned when none is found.
+        If CurrentCell Is Nothing Then Return Nothing
         For i As Integer = CurrentRow.Index To 0 Step -1
             If CurrentRow.Index = i Then
                 For j As Integer = CurrentCell.ColumnIndex - 1 To 0 Step -1
