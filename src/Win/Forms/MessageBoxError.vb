@@ -233,9 +233,11 @@ Namespace Win.Forms
 
             ' 32 by 32 matches the size of picIcon.
             Dim im As New Bitmap(32, 32)
-            Dim g As Graphics = Graphics.FromImage(im)
-            'アイコンからBitmapを描画する（32*32で描画)
-            g.DrawIcon(Me._Icon, 0, 0)
+            Using g As Graphics = Graphics.FromImage(im)
+                'アイコンからBitmapを描画する（32*32で描画)
+                g.DrawIcon(Me._Icon, 0, 0)
+            End Using
+            If picIcon.Image IsNot Nothing Then picIcon.Image.Dispose()
             picIcon.Image = im
 
         End Sub
