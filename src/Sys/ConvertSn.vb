@@ -20,8 +20,7 @@ Public Class ConvertSn
     ' rather than 5. A new CultureInfo is built on each call, so changing its calendar never
     ' touches the thread's culture. JapaneseCalendar starts at the Meiji era, and earlier dates
     ' throw ArgumentOutOfRangeException.
-    Dim ret As String = System.DateTime.Now.ToString("ggyy年M月d日", ci)
-    Return ret
+    Return System.DateTime.Now.ToString("ggyy年M月d日", ci)
   End Function
   ''' <summary><para>指定日付を和暦形式へ変換する</para></summary>
   ''' <remarks><para>Overloads</para></remarks>
@@ -39,12 +38,9 @@ Public Class ConvertSn
   ''' The returned DataRow is the source row itself, so changes to it go to the table.
   ''' </summary>
   Public Shared Function ConversionFromDgrToDr(ByVal dgvRow As System.Windows.Forms.DataGridViewRow) As System.Data.DataRow
-    Dim dgvRowTemp As System.Windows.Forms.DataGridViewRow
-    dgvRowTemp = dgvRow
-    Dim dv As System.Data.DataRowView = DirectCast(dgvRowTemp.DataBoundItem, _
+    Dim dv As System.Data.DataRowView = DirectCast(dgvRow.DataBoundItem, _
         System.Data.DataRowView)
-    Dim dr As System.Data.DataRow = dv.Row
-    Return dr
+    Return dv.Row
   End Function
 #End Region
 #Region "インチ・センチの相互変換"
@@ -337,7 +333,7 @@ Public Class ConvertSn
   Public Shared Function TaniTrans(ByVal value As Double, ByVal type As TaniTrans_Type, _
                                    ByVal decPoint As Integer) As Double
     Dim x As Double = TaniTrans(value, type)
-    Dim y As Double = Convert.ToDouble(Math.Pow(10, decPoint))
+    Dim y As Double = Math.Pow(10, decPoint)
     ' Uses the same half-away-from-zero rule as the Decimal overload. Values such as 2.345 have no
     ' exact binary form, so x * y can land just off .5.
     If x > 0 Then

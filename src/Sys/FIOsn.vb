@@ -82,8 +82,7 @@ Namespace Sys
             )
                 Dim Formatter As New BinaryFormatter()
                 Try
-                    Dim result As Object = Formatter.Deserialize(fstream)
-                    Return result
+                    Return Formatter.Deserialize(fstream)
                 Catch ex As Exception
                     Return Nothing
                 Finally
@@ -163,8 +162,7 @@ Namespace Sys
             )
 
                 Try
-                    Dim result As Object = Serializer.Deserialize(fstream)
-                    Return result
+                    Return Serializer.Deserialize(fstream)
                 Catch ex As Exception
                     Return Nothing
                 Finally

@@ -678,7 +678,7 @@ Namespace Sys
         ''' <param name="str">対象となる文字列</param>
         ''' <returns>変換された文字列</returns>
         Public Shared Function NumHalfConvert(ByVal str As String) As String
-            Dim result As String = str _
+            Return str _
                 .Replace("０", "0") _
                 .Replace("１", "1") _
                 .Replace("２", "2") _
@@ -690,7 +690,6 @@ Namespace Sys
                 .Replace("７", "7") _
                 .Replace("８", "8") _
                 .Replace("９", "9")
-            Return result
         End Function
 
         ''' <summary>

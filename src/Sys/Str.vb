@@ -9,8 +9,7 @@ Public Class Str
   ''' reports 1.
   ''' </summary>
   Public Shared Function TextBoxRowCount(ByVal handle As System.IntPtr) As Integer
-    Dim ret As Integer = SendMessage(handle, EM_GETLINECOUNT, 0, 0)
-    Return ret
+    Return SendMessage(handle, EM_GETLINECOUNT, 0, 0)
   End Function
 
   'TextBoxの行数を取得する関数

@@ -4,8 +4,6 @@ Namespace Win.Forms
 Public Class DataGridView_Cust
     Inherits System.Windows.Forms.DataGridView
 
-    Private _debug As Boolean = True
-
 #Region "行番号表示"
     Private _ShowNumber As Boolean = False
 
@@ -305,8 +303,6 @@ Public Class DataGridView_Cust
 
 #Region "上下左右フォーカス"
             If TabStopNotReadOnly = True Then
-                Dim frm As Form = CType(Me.TopLevelControl, Form)
-
                 If (EnterFocus) = EnterMode_Type.UpDown Then
                     If (e.KeyCode = Keys.Enter) Then
 

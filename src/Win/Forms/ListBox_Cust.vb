@@ -13,8 +13,7 @@ Public Class ListBox_Cust
     ''' </summary>
     Public ReadOnly Property SelectedIndex2() As Integer
         Get
-            Dim indx As Integer = Me.IndexFromPoint(Me.PointToClient(MousePosition))
-            Return indx
+            Return Me.IndexFromPoint(Me.PointToClient(MousePosition))
         End Get
     End Property
 End Class
