@@ -61,7 +61,7 @@ Public Class ConvertSn
   ''' <returns>弧度法</returns>
   Public Shared Function DegreeToRadian(ByVal degree As Decimal) As Decimal
     ' Multiplying before dividing keeps Decimal precision. Example: 90 returns about 1.5707963.
-    Return degree * 3.14159265358979323846D / 180
+    Return degree * MathSn.PI / 180
   End Function
   ''' <summary>度数法(degree)を弧度法(radian)へ変換</summary>
   ''' <param name="degree">度数法</param>
@@ -77,7 +77,7 @@ Public Class ConvertSn
   ''' <returns>度数法</returns>
   Public Shared Function RadianToDegree(ByVal radian As Decimal) As Decimal
     ' Example: the pi constant returns 180.
-    Return radian * 180 / 3.14159265358979323846D
+    Return radian * 180 / MathSn.PI
   End Function
   ''' <summary>弧度法(radian)を度数法(degree)へ変換</summary>
   ''' <param name="radian">弧度法</param>
@@ -142,67 +142,67 @@ Public Class ConvertSn
     Select Case type
       '重量変換
       Case TaniTrans_Type.kgf_To_N
-        ret = value * 9.80665D
+        ret = value * MathSn.SI_CGS
       Case TaniTrans_Type.kgf_To_kN
-        ret = value * 9.80665D * 0.001D
+        ret = value * MathSn.SI_CGS * 0.001D
       ' 1 tf is 1000 kgf, or 9806.65 N, which is 9.80665 kN, so the factor equals the kgf-to-N
       ' factor.
       Case TaniTrans_Type.tf_To_kN
-        ret = value * 9.80665D
+        ret = value * MathSn.SI_CGS
         '集中荷重変換
       Case TaniTrans_Type.kgfcm_To_Nmm
-        ret = value * 9.80665D * 10
+        ret = value * MathSn.SI_CGS * 10
       Case TaniTrans_Type.kgfcm_To_Nm
-        ret = value * 9.80665D * 0.01D
+        ret = value * MathSn.SI_CGS * 0.01D
         '分布荷重変換
       Case TaniTrans_Type.kgf_cm2_To_N_mm2
         ' 1 cm² is 100 mm², so 1 kgf/cm² is 0.0980665 N/mm².
-        ret = value * 9.80665D * 0.01D
+        ret = value * MathSn.SI_CGS * 0.01D
       Case TaniTrans_Type.kgf_cm3_To_N_mm3
-        ret = value * 9.80665D * 0.001D
+        ret = value * MathSn.SI_CGS * 0.001D
       Case TaniTrans_Type.kgfcm_To_kNm
         ' 1 kgf·cm is 9.80665 N × 0.01 m, which is 0.0980665 N·m or 0.0000980665 kN·m.
-        ret = value * 9.80665D * 0.00001D
+        ret = value * MathSn.SI_CGS * 0.00001D
       Case TaniTrans_Type.kgf_cm2_To_kN_m2
         ' 1 kgf/cm² is 9.80665 N/cm², which is 98066.5 N/m² or 98.0665 kN/m², hence the factor of
         ' 10.
-        ret = value * 9.80665D * 10
+        ret = value * MathSn.SI_CGS * 10
       Case TaniTrans_Type.kgf_cm3_To_kN_m3
         ' 1 cm³ is 10⁻⁶ m³, so 1 kgf/cm³ is 9806.65 kN/m³.
-        ret = value * 9.80665D * 1000
+        ret = value * MathSn.SI_CGS * 1000
         '荷重変換
       Case TaniTrans_Type.kgf_m_To_N_mm
         ' 1 kgf/m is 9.80665 N spread over 1000 mm.
-        ret = value * 9.80665D / 1000
+        ret = value * MathSn.SI_CGS / 1000
       Case TaniTrans_Type.kgf_m_To_N_m
-        ret = value * 9.80665D
+        ret = value * MathSn.SI_CGS
       ' From here on, each case is the inverse of one above, dividing where that one multiplies.
       Case TaniTrans_Type.N_To_kgf
-        ret = value / 9.80665D
+        ret = value / MathSn.SI_CGS
       Case TaniTrans_Type.kN_To_kgf
-        ret = value / 9.80665D * 1000
+        ret = value / MathSn.SI_CGS * 1000
       Case TaniTrans_Type.kN_To_tf
-        ret = value / 9.80665D
+        ret = value / MathSn.SI_CGS
         '荷重変換
       Case TaniTrans_Type.Nmm_To_kgfcm
-        ret = value / 9.80665D / 10
+        ret = value / MathSn.SI_CGS / 10
       Case TaniTrans_Type.Nm_To_kgfcm
-        ret = value / 9.80665D / 0.01D
+        ret = value / MathSn.SI_CGS / 0.01D
         '分布荷重変換
       Case TaniTrans_Type.N_mm2_To_kgf_cm2
-        ret = value / 9.80665D / 0.01D
+        ret = value / MathSn.SI_CGS / 0.01D
       Case TaniTrans_Type.N_mm3_To_kgf_cm3
-        ret = value / 9.80665D / 0.001D
+        ret = value / MathSn.SI_CGS / 0.001D
       Case TaniTrans_Type.kNm_To_kgfcm
-        ret = value / 9.80665D / 0.00001D
+        ret = value / MathSn.SI_CGS / 0.00001D
       Case TaniTrans_Type.kN_m2_To_kgf_cm2
-        ret = value / 9.80665D / 10
+        ret = value / MathSn.SI_CGS / 10
       Case TaniTrans_Type.kN_m3_To_kgf_cm3
-        ret = value / 9.80665D / 1000
+        ret = value / MathSn.SI_CGS / 1000
       Case TaniTrans_Type.N_mm_To_kgf_m
-        ret = value / 9.80665D * 1000
+        ret = value / MathSn.SI_CGS * 1000
       Case TaniTrans_Type.N_m_To_kgf_m
-        ret = value / 9.80665D
+        ret = value / MathSn.SI_CGS
         '応力度変換
       Case TaniTrans_Type.kgf_mm2_To_kgf_cm2
         ' These are pure area conversions without gravity: 1 cm² is 100 mm², and 1 N/mm² is 1000
