@@ -104,31 +104,31 @@ Namespace Sys
             Optional ByVal bln As Boolean = True _
         ) As Decimal
 
-            Dim Length As Integer = column.Table.Rows.Count - 1
-            Dim Comb2 As Boolean = True
+            Dim lastIndex As Integer = column.Table.Rows.Count - 1
+            Dim isFirst As Boolean = True
             Dim i As Integer
             Dim result As Decimal
-            Dim DecArray(Length) As Decimal
-            For i = 0 To Length
+            Dim DecArray(lastIndex) As Decimal
+            For i = 0 To lastIndex
                 If Decimal.TryParse(column.Table.Rows.Item(i).Item(column.ColumnName).ToString, DecArray(i)) Then
                     If bln = True Then
-                        If Comb2 Then
+                        If isFirst Then
                             result = DecArray(i)
                         ElseIf result < DecArray(i) Then
                             result = DecArray(i)
                         End If
                     ElseIf bln = False Then
-                        If Comb2 Then
+                        If isFirst Then
                             result = DecArray(i)
                         ElseIf result > DecArray(i) Then
                             result = DecArray(i)
                         End If
                     End If
-                    Comb2 = False
+                    isFirst = False
                 End If
             Next
 
-            If Comb2 Then
+            If isFirst Then
                 Return Decimal.Zero
             Else
                 Return result
@@ -150,34 +150,34 @@ Namespace Sys
             Optional ByVal bln As Boolean = True _
         ) As Decimal
 
-            Dim Length As Integer = column.Table.Rows.Count - 1
-            Dim Comb2 As Boolean = True
+            Dim lastIndex As Integer = column.Table.Rows.Count - 1
+            Dim isFirst As Boolean = True
             Dim i As Integer
             Dim result As Decimal
-            Dim DecArray(Length) As Decimal
+            Dim DecArray(lastIndex) As Decimal
             If startIndex <= endIndex Then
-                If Length >= startIndex Then
-                    If Length >= endIndex Then
+                If lastIndex >= startIndex Then
+                    If lastIndex >= endIndex Then
                         For i = startIndex To endIndex
                             If Decimal.TryParse(column.Table.Rows.Item(i).Item(column.ColumnName).ToString, DecArray(i)) Then
                                 If bln = True Then
-                                    If Comb2 Then
+                                    If isFirst Then
                                         result = DecArray(i)
                                     ElseIf result < DecArray(i) Then
                                         result = DecArray(i)
                                     End If
                                 ElseIf bln = False Then
-                                    If Comb2 Then
+                                    If isFirst Then
                                         result = DecArray(i)
                                     ElseIf result > DecArray(i) Then
                                         result = DecArray(i)
                                     End If
                                 End If
-                                Comb2 = False
+                                isFirst = False
                             End If
                         Next
 
-                        If Comb2 Then
+                        If isFirst Then
                             Return Decimal.Zero
                         Else
                             Return result
@@ -235,16 +235,16 @@ Namespace Sys
             Optional ByVal bln As Boolean = True _
         ) As Integer
 
-            Dim Length As Integer = column.Table.Rows.Count - 1
-            Dim Comb2 As Boolean = True
+            Dim lastIndex As Integer = column.Table.Rows.Count - 1
+            Dim isFirst As Boolean = True
             Dim i As Integer
             Dim result As Integer = -1
             Dim tmp As Decimal
-            Dim DecArray(Length) As Decimal
-            For i = 0 To Length
+            Dim DecArray(lastIndex) As Decimal
+            For i = 0 To lastIndex
                 If Decimal.TryParse(column.Table.Rows.Item(i).Item(column.ColumnName).ToString, DecArray(i)) Then
                     If bln = True Then
-                        If Comb2 Then
+                        If isFirst Then
                             tmp = DecArray(i)
                             result = i
                         ElseIf tmp < DecArray(i) Then
@@ -252,7 +252,7 @@ Namespace Sys
                             result = i
                         End If
                     ElseIf bln = False Then
-                        If Comb2 Then
+                        If isFirst Then
                             tmp = DecArray(i)
                             result = i
                         ElseIf tmp > DecArray(i) Then
@@ -260,7 +260,7 @@ Namespace Sys
                             result = i
                         End If
                     End If
-                    Comb2 = False
+                    isFirst = False
                 End If
             Next
 
@@ -282,21 +282,21 @@ Namespace Sys
             Optional ByVal bln As Boolean = True _
         ) As Integer
 
-            Dim Length As Integer = column.Table.Rows.Count - 1
-            Dim Comb2 As Boolean = True
+            Dim lastIndex As Integer = column.Table.Rows.Count - 1
+            Dim isFirst As Boolean = True
             Dim i As Integer
             Dim result As Integer = -1
             Dim tmp As Decimal
-            Dim DecArray(Length) As Decimal
+            Dim DecArray(lastIndex) As Decimal
             If Not startIndex > endIndex Then
-                If Length >= startIndex Then
-                    If Length < endIndex Then
+                If lastIndex >= startIndex Then
+                    If lastIndex < endIndex Then
                         Return -1
                     End If
                     For i = startIndex To endIndex
                         If Decimal.TryParse(column.Table.Rows.Item(i).Item(column.ColumnName).ToString, DecArray(i)) Then
                             If bln = True Then
-                                If Comb2 Then
+                                If isFirst Then
                                     tmp = DecArray(i)
                                     result = i
                                 ElseIf tmp < DecArray(i) Then
@@ -304,7 +304,7 @@ Namespace Sys
                                     result = i
                                 End If
                             ElseIf bln = False Then
-                                If Comb2 Then
+                                If isFirst Then
                                     tmp = DecArray(i)
                                     result = i
                                 ElseIf tmp > DecArray(i) Then
@@ -312,7 +312,7 @@ Namespace Sys
                                     result = i
                                 End If
                             End If
-                            Comb2 = False
+                            isFirst = False
                         End If
                     Next
                     Return result
@@ -332,31 +332,31 @@ Namespace Sys
             Optional ByVal bln As Boolean = True _
         ) As Decimal
 
-            Dim Length As Integer = row.Table.Columns.Count - 1
-            Dim Comb2 As Boolean = True
+            Dim lastIndex As Integer = row.Table.Columns.Count - 1
+            Dim isFirst As Boolean = True
             Dim i As Integer
             Dim result As Decimal
-            Dim DecArray(Length) As Decimal
-            For i = 0 To Length
+            Dim DecArray(lastIndex) As Decimal
+            For i = 0 To lastIndex
                 If Decimal.TryParse(row.Item(i).ToString, DecArray(i)) Then
                     If bln = True Then
-                        If Comb2 Then
+                        If isFirst Then
                             result = DecArray(i)
                         ElseIf result < DecArray(i) Then
                             result = DecArray(i)
                         End If
                     ElseIf bln = False Then
-                        If Comb2 Then
+                        If isFirst Then
                             result = DecArray(i)
                         ElseIf result > DecArray(i) Then
                             result = DecArray(i)
                         End If
                     End If
-                    Comb2 = False
+                    isFirst = False
                 End If
             Next
 
-            If Comb2 Then
+            If isFirst Then
                 Return Decimal.Zero
             Else
                 Return result
@@ -375,7 +375,7 @@ Namespace Sys
         ) As Decimal
 
             Dim ColumnLength As Integer = table.Columns.Count
-            Dim Comb2 As Boolean = True
+            Dim isFirst As Boolean = True
             Dim RowLength As Integer = table.Rows.Count
             Dim result As Decimal
             Dim DecArray(ColumnLength * RowLength) As Decimal
@@ -384,23 +384,23 @@ Namespace Sys
                 For i2 = 0 To ColumnLength - 1
                     If Decimal.TryParse(table.Rows(i1).Item(i2).ToString, DecArray(i1)) Then
                         If bln = True Then
-                            If Comb2 Then
+                            If isFirst Then
                                 result = DecArray(i1)
                             ElseIf result < DecArray(i1) Then
                                 result = DecArray(i1)
                             End If
                         ElseIf bln = False Then
-                            If Comb2 Then
+                            If isFirst Then
                                 result = DecArray(i1)
                             ElseIf result > DecArray(i1) Then
                                 result = DecArray(i1)
                             End If
                         End If
-                        Comb2 = False
+                        isFirst = False
                     End If
                 Next
             Next
-            If Comb2 Then
+            If isFirst Then
                 Return Decimal.Zero
             Else
                 Return result
