@@ -29,9 +29,9 @@ Namespace Win.Forms
         Public Shared Function Show(ByVal title As String, ByVal detailMsg As String, ByVal e As Microsoft.VisualBasic.ApplicationServices.UnhandledExceptionEventArgs) As DialogResultMsg
             ' This constructor makes the form write ExitApplication back into e when it closes.
             ' Using disposes the form only after DialogResult2 has been read.
-            Using common As New MessageBoxError(title, detailMsg, e)
-                common.ShowDialog()
-                Return common.DialogResult2
+            Using dialog As New MessageBoxError(title, detailMsg, e)
+                dialog.ShowDialog()
+                Return dialog.DialogResult2
             End Using
         End Function
 
@@ -44,14 +44,14 @@ Namespace Win.Forms
         ''' <param name="notContinue">続行ボタン非表示</param>
         ''' <remarks>致命的例外等で続行しない場合に用いる</remarks>
         Public Shared Function Show(ByVal title As String, ByVal detailMsg As String, ByVal e As Microsoft.VisualBasic.ApplicationServices.UnhandledExceptionEventArgs, ByVal notContinue As Boolean) As DialogResultMsg
-            Using common As New MessageBoxError(title, detailMsg, e)
+            Using dialog As New MessageBoxError(title, detailMsg, e)
                 ' With Continue hidden, Exit is the only button left that sets a result.
-                common.btnContinue.Visible = False
+                dialog.btnContinue.Visible = False
                 ' The designer text mentions Continue, so it is replaced with a message naming
                 ' only Exit.
-                common.lblMessage01.Text = "アプリケーションのコンポーネントで、例外が発生しました。" & Environment.NewLine & "[終了]をクリックすると、アプリケーションは直ちに終了します。"
-                common.ShowDialog()
-                Return common.DialogResult2
+                dialog.lblMessage01.Text = "アプリケーションのコンポーネントで、例外が発生しました。" & Environment.NewLine & "[終了]をクリックすると、アプリケーションは直ちに終了します。"
+                dialog.ShowDialog()
+                Return dialog.DialogResult2
             End Using
         End Function
 
@@ -65,9 +65,9 @@ Namespace Win.Forms
         Public Shared Function Show(ByVal title As String, ByVal detailMsg As String, ByVal ex As Exception) As DialogResultMsg
             ' The Exception constructor leaves _newUEE False, so only the caller acts on the
             ' returned value.
-            Using common As New MessageBoxError(title, detailMsg, ex)
-                common.ShowDialog()
-                Return common.DialogResult2
+            Using dialog As New MessageBoxError(title, detailMsg, ex)
+                dialog.ShowDialog()
+                Return dialog.DialogResult2
             End Using
         End Function
 
@@ -80,11 +80,11 @@ Namespace Win.Forms
         ''' <param name="notContinue">続行ボタン非表示</param>
         ''' <remarks>致命的例外等で続行しない場合に用いる</remarks>
         Public Shared Function Show(ByVal title As String, ByVal detailMsg As String, ByVal ex As Exception, ByVal notContinue As Boolean) As DialogResultMsg
-            Using common As New MessageBoxError(title, detailMsg, ex)
-                common.btnContinue.Visible = False
-                common.lblMessage01.Text = "アプリケーションのコンポーネントで、例外が発生しました。" & Environment.NewLine & "[終了]をクリックすると、アプリケーションは直ちに終了します。"
-                common.ShowDialog()
-                Return common.DialogResult2
+            Using dialog As New MessageBoxError(title, detailMsg, ex)
+                dialog.btnContinue.Visible = False
+                dialog.lblMessage01.Text = "アプリケーションのコンポーネントで、例外が発生しました。" & Environment.NewLine & "[終了]をクリックすると、アプリケーションは直ちに終了します。"
+                dialog.ShowDialog()
+                Return dialog.DialogResult2
             End Using
         End Function
 
@@ -199,7 +199,7 @@ Namespace Win.Forms
         ''' 初期設定
         ''' </summary>
         ''' <remarks></remarks>
-        Private Sub DlgError_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+        Private Sub MessageBoxError_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
 
             'Setting for form
             DialogSettings()
