@@ -219,7 +219,7 @@ Namespace Win.Forms
             End If
         End Sub
 
-        Protected Overloads Overrides Sub onKeyPress(ByVal e As KeyPressEventArgs)
+        Protected Overloads Overrides Sub OnKeyPress(ByVal e As KeyPressEventArgs)
             If Me.ReadOnly = False Then
                 MyBase.OnKeyPress(e)
             Else
