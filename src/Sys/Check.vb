@@ -47,8 +47,8 @@ Public Class Check
         Return False
       End If
       '入力値が規定値の範囲に適合しないなら
-      If (scpStartValue > Integer.Parse(textBox.Text) OrElse _
-          Integer.Parse(textBox.Text) > scpEndValue) Then
+      If (scpStartValue > parseValue OrElse _
+          parseValue > scpEndValue) Then
         '入力チェック終了後のメッセージ
         If String.Compare(scpStart, scpEnd) = 0 Then
           ' Both bounds are inclusive, so with 0 and 100 the values 0 and 100 both pass. Bounds
@@ -61,7 +61,7 @@ Public Class Check
                                         MessageBoxIcon.Exclamation)
         Else
           Win.Forms.MessageBoxCust.Show("入力値が範囲外です。" + Environment.NewLine + _
-                                 "【入力可能範囲:" + scpStart.ToString() + "～" + scpEnd + "】", _
+                                 "【入力可能範囲:" + scpStart + "～" + scpEnd + "】", _
                                  "入力値の規定オーバー", _
                                  MessageBoxButtons.OK, _
                                  MessageBoxIcon.Exclamation)
@@ -95,8 +95,8 @@ Public Class Check
         Return False
       End If
       '入力値が規定値の範囲に適合しないなら
-      If (scpStartValue > Decimal.Parse(textBox.Text) OrElse _
-          Decimal.Parse(textBox.Text) > scpEndValue) Then
+      If (scpStartValue > parseValue OrElse _
+          parseValue > scpEndValue) Then
         '入力チェック終了後のメッセージ
         If String.Compare(scpStart, scpEnd) = 0 Then
           Win.Forms.MessageBoxCust.Show("入力値が範囲外です。" + Environment.NewLine + _
@@ -106,7 +106,7 @@ Public Class Check
                                        MessageBoxIcon.Exclamation)
         Else
           Win.Forms.MessageBoxCust.Show("入力値が範囲外です。" + Environment.NewLine + _
-                                 "【入力可能範囲:" + scpStart.ToString() + "～" + scpEnd + "】", _
+                                 "【入力可能範囲:" + scpStart + "～" + scpEnd + "】", _
                                  "入力値の規定オーバー", _
                                  MessageBoxButtons.OK, _
                                  MessageBoxIcon.Exclamation)
@@ -168,8 +168,8 @@ Public Class Check
         Return False
       End If
       '入力値が規定値の範囲に適合しないなら
-      If (scpStartValue > Integer.Parse(str) OrElse _
-          Integer.Parse(str) > scpEndValue) Then
+      If (scpStartValue > parseValue OrElse _
+          parseValue > scpEndValue) Then
         '入力チェック終了後のメッセージ
         If String.Compare(scpStart, scpEnd) = 0 Then
           Win.Forms.MessageBoxCust.Show("入力値が範囲外です。" + Environment.NewLine + _
@@ -179,7 +179,7 @@ Public Class Check
                                         MessageBoxIcon.Exclamation)
         Else
           Win.Forms.MessageBoxCust.Show("入力値が範囲外です。" + Environment.NewLine + _
-                                 "【入力可能範囲:" + scpStart.ToString() + "～" + scpEnd + "】", _
+                                 "【入力可能範囲:" + scpStart + "～" + scpEnd + "】", _
                                  "入力値の規定オーバー", _
                                  MessageBoxButtons.OK, _
                                  MessageBoxIcon.Exclamation)
@@ -208,8 +208,8 @@ Public Class Check
         Return False
       End If
       '入力値が規定値の範囲に適合しないなら
-      If (scpStartValue > Decimal.Parse(str) OrElse _
-          Decimal.Parse(str) > scpEndValue) Then
+      If (scpStartValue > parseValue OrElse _
+          parseValue > scpEndValue) Then
         '入力チェック終了後のメッセージ
         If String.Compare(scpStart, scpEnd) = 0 Then
           Win.Forms.MessageBoxCust.Show("入力値が範囲外です。" + Environment.NewLine + _
@@ -219,7 +219,7 @@ Public Class Check
                                        MessageBoxIcon.Exclamation)
         Else
           Win.Forms.MessageBoxCust.Show("入力値が範囲外です。" + Environment.NewLine + _
-                                 "【入力可能範囲:" + scpStart.ToString() + "～" + scpEnd + "】", _
+                                 "【入力可能範囲:" + scpStart + "～" + scpEnd + "】", _
                                  "入力値の規定オーバー", _
                                  MessageBoxButtons.OK, _
                                  MessageBoxIcon.Exclamation)
