@@ -33,12 +33,12 @@ Namespace Sys
                 Dim MaxValue As Decimal?
                 For i = 0 To Length - 1
                     If Decimal.TryParse(value(i).ToString, dec) _
-                    AndAlso scopeStart <= Decimal.Parse(value(i).ToString) _
-                    AndAlso scopeEnd > Decimal.Parse(value(i).ToString) Then
+                    AndAlso scopeStart <= dec _
+                    AndAlso scopeEnd > dec Then
                         If MaxValue Is Nothing Then
-                            MaxValue = Decimal.Parse(value(i).ToString)
-                        ElseIf MaxValue < Decimal.Parse(value(i).ToString) Then
-                            MaxValue = Decimal.Parse(value(i).ToString)
+                            MaxValue = dec
+                        ElseIf MaxValue < dec Then
+                            MaxValue = dec
                         End If
                     End If
                 Next
@@ -47,12 +47,12 @@ Namespace Sys
                 Dim MinValue As Decimal?
                 For i = 0 To Length - 1
                     If Decimal.TryParse(value(i).ToString, dec) _
-                    AndAlso scopeStart <= Decimal.Parse(value(i).ToString) _
-                    AndAlso scopeEnd > Decimal.Parse(value(i).ToString) Then
+                    AndAlso scopeStart <= dec _
+                    AndAlso scopeEnd > dec Then
                         If MinValue Is Nothing Then
-                            MinValue = Decimal.Parse(value(i).ToString)
-                        ElseIf MinValue > Decimal.Parse(value(i).ToString) Then
-                            MinValue = Decimal.Parse(value(i).ToString)
+                            MinValue = dec
+                        ElseIf MinValue > dec Then
+                            MinValue = dec
                         End If
                     End If
                 Next
@@ -684,7 +684,6 @@ Namespace Sys
                 .Replace("２", "2") _
                 .Replace("３", "3") _
                 .Replace("４", "4") _
-                .Replace("４", "4") _
                 .Replace("５", "5") _
                 .Replace("６", "6") _
                 .Replace("７", "7") _
@@ -702,9 +701,7 @@ Namespace Sys
             Return If( _
                 bln, _
                 Decimal.TryParse(NumHalfConvert(value), dec), _
-                If(bln = False, _
-                Decimal.TryParse(value, dec), _
-                Nothing))
+                Decimal.TryParse(value, dec))
 
         End Function
 
