@@ -94,9 +94,8 @@ Namespace Win.Forms
         ''' <returns>DialogResult</returns>
         ''' <remarks></remarks>
         Private Shadows Function ShowDialog() As DialogResult
-            ' No result is assigned here, so this returns the default DialogResult. The Show
-            ' methods read DialogResult2 instead.
-            MyBase.ShowDialog()
+            ' The Show methods read DialogResult2, not this result.
+            Return MyBase.ShowDialog()
         End Function
 
         ''' <summary>ダイアログ戻り値</summary>
